@@ -218,13 +218,13 @@ Public Class clsSLRegistry
     End Property
     Public ReadOnly Property strSLInstallCDServerPath As String
         Get
-            strSLInstallCDServerPath = "C:\SLInstallCD\SLSInstall2019"
+            strSLInstallCDServerPath = "C:\SLInstallCD\SLS-Install-2020"
         End Get
     End Property
 
     Public ReadOnly Property strSLInstallCDSQLServerPath As String
         Get
-            strSLInstallCDSQLServerPath = "C:\SLInstallCD\SQLServer2017"
+            strSLInstallCDSQLServerPath = "C:\SLInstallCD\SQLServer-2019"
         End Get
     End Property
 
@@ -555,7 +555,7 @@ Public Class clsSLRegistry
     Public Function DownloadClientSoftware() As String
         DownloadClientSoftware = "Downloading Client Software" & vbNewLine
         Try
-            Dim strURL As String = "https://downloads.example/software/" & objSLRegistry.strSLClientSoftwareFilename
+            Dim strURL As String = My.Settings.strDownloadSite & objSLRegistry.strSLClientSoftwareFilename
             Dim strFilePath As String = Blank
             ' Files land in C:\SLInstallCD, which CheckFolderStructure creates.
             strFilePath = objSLRegistry.strSLInstallCDPath & "\" & objSLRegistry.strSLClientSoftwareFilename
@@ -571,7 +571,7 @@ Public Class clsSLRegistry
     Public Function DownloadSQLServer2019() As String
         DownloadSQLServer2019 = "Downloading SQL Server 2017 Software" & vbNewLine
         Try
-            Dim strURL As String = "https://downloads.example/software/" & objSLRegistry.strSQLServer2019Filename
+            Dim strURL As String = My.Settings.strDownloadSite & objSLRegistry.strSQLServer2019Filename
             Dim strFilePath As String = Blank
             strFilePath = objSLRegistry.strSLInstallCDPath & "\" & objSLRegistry.strSQLServer2019Filename
             If Not DownloadFile(strURL, strFilePath) Then Throw New Exception(modSLUpdate.strError)
@@ -583,7 +583,7 @@ Public Class clsSLRegistry
     Public Function DownloadServerSoftware() As String
         DownloadServerSoftware = "Downloading Server Software" & vbNewLine
         Try
-            Dim strURL As String = "https://downloads.example/software/" & objSLRegistry.strSLServerSoftwareFilename
+            Dim strURL As String = My.Settings.strDownloadSite & objSLRegistry.strSLServerSoftwareFilename
             Dim strFilePath As String = Blank
             strFilePath = objSLRegistry.strSLInstallCDPath & "\" & objSLRegistry.strSLServerSoftwareFilename
             If Not DownloadFile(strURL, strFilePath) Then Throw New Exception(modSLUpdate.strError)
