@@ -342,15 +342,15 @@ Public Class clsSLRegistry
                 mstrDBServer = GetDBServerName32()
                 mstrLMServer = GetLMServerName32()
                 mstrDatabase = GetDatabaseName32()
-                mintDailyPostMinutes = GetDailyPostMinutesCU()
-                mintDailyPostStart = GetDailyPostStartCU()
-                mintDailyPostStop = GetDailyPostStopCU()
+                mintDailyPostMinutes = GetDailyPostMinutes32()
+                mintDailyPostStart = GetDailyPostStart32()
+                mintDailyPostStop = GetDailyPostStop32()
             End If
             ' The last update is read from the current user's hive on both OS types, so it is
             ' tracked per Windows user.
             mintLastUpdate = GetLastUpdateInstalledCU()
         Catch ex As Exception
-            mstrError = Blank
+            mstrError = ex.Message
             AddToLog(mstrError, False)
         End Try
     End Sub

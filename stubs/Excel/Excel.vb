@@ -1179,7 +1179,8 @@ Namespace Microsoft.Office.Interop.Excel
             Next
             Dim lstRows As New List(Of Object())
             For intRow As Integer = intFirst To intLast
-                lstRows.Add(Enumerable.Range(intColFirst, intColLast - intColFirst + 1).Select(Function(c) mobjSheet.GetCell(intRow, c)).ToArray)
+                Dim intThisRow As Integer = intRow
+                lstRows.Add(Enumerable.Range(intColFirst, intColLast - intColFirst + 1).Select(Function(c) mobjSheet.GetCell(intThisRow, c)).ToArray)
             Next
             Dim lstSorted = lstRows.ToList
             lstSorted.Sort(Function(a, b)
