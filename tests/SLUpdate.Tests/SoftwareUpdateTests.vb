@@ -29,7 +29,8 @@ Public Class SoftwareUpdateTests
         File.Delete(Path.Combine(objSLRegistry.strSLApplicationPath, "Update2652.txt"))
         Using frm = Shown(Of frmSLUpdate)()
             frm.btnInstallUpdates.PerformClick()
-            Assert.True(frm.rtbLog.Text.IndexOf("...update 2651 installed.") < frm.rtbLog.Text.IndexOf("...update 2652 installed."))
+            Assert.Contains("...update 2651 installed." & vbCrLf & "Installing update 2652", frm.rtbLog.Text)
+            Assert.Contains("...update 2652 installed.", frm.rtbLog.Text)
         End Using
         Assert.Equal("Update 2652" & vbLf, File.ReadAllText(Path.Combine(objSLRegistry.strSLApplicationPath, "Update2652.txt")))
         Assert.Equal(2652, objSLRegistry.intLastUpdate)
