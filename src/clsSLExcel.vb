@@ -425,7 +425,7 @@ Public Class clsSLExcel
         Try
             xxxRow = mapp.Worksheets.Count
             For xxx = 1 To xxxRow
-                If mapp.Worksheets(xxx).ToString = pstrname Then
+                If mapp.Worksheets(xxx).Name = pstrname Then
                     mws(xxx) = mapp.Worksheets(xxx)
                     ok = True
                     Exit For
@@ -1062,7 +1062,7 @@ Public Class clsSLExcel
             Try
                 Dim xlChart As Excel.Chart = mapp.ActiveChart
                 If xlChart Is Nothing Then
-                    xlChart = ws.ChartObjects("Chart 1")
+                    xlChart = ws.ChartObjects("Chart 1").Chart
                 End If
                 xlChart.Delete()
             Catch ex As Exception
@@ -1666,14 +1666,14 @@ Public Class clsSLExcel
             For xxx As Integer = 0 To mapp.Charts.Count
                 Try
                     mapp.ActiveWorkbook.ActiveSheet.ChartObjects(xxx).Activate()
-                    mapp.ActiveWorkbook.ActiveSheet.Parent.Delete()
+                    mapp.ActiveChart.Parent.Delete()
                 Catch ex As Exception
                     mstrError = ex.Message
                 End Try
             Next
             Try
                 mapp.ActiveWorkbook.ActiveSheet.ChartObjects("Chart 1").Activate()
-                mapp.ActiveWorkbook.ActiveSheet.Parent.Delete()
+                mapp.ActiveChart.Parent.Delete()
             Catch ex As Exception
                 mstrError = ex.Message
             End Try
@@ -1681,8 +1681,18 @@ Public Class clsSLExcel
             mstrError = ex.Message
         End Try
     End Sub
+    ''' <summary>
+    ''' Adds a sheet named pstrname after the last one and holds it in mws by its index.
+    ''' </summary>
     Public Sub WSAdd(ByVal pstrname As String)
         Dim ws As Object = mapp.ActiveSheet
+        Try
+            ws = mapp.ActiveWorkbook.Sheets.Add(, mapp.ActiveWorkbook.Sheets(mapp.ActiveWorkbook.Sheets.Count))
+            ws.Name = pstrname
+            mws(ws.Index) = ws
+        Catch ex As Exception
+            mstrError = ex.Message
+        End Try
     End Sub
     Public Sub WSDelete(ByVal pstrname As String)
     End Sub

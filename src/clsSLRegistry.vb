@@ -466,6 +466,7 @@ Public Class clsSLRegistry
                     UnZip &= "   ***" & objFile.Name & " (" & ex.Message & ") " & vbNewLine
                 End Try
             Next
+            objZip.Dispose()
             UnZip &= "...unzip complete." & vbNewLine
         Catch ex As Exception
             UnZip &= "*** " & ex.Message & vbNewLine

@@ -618,7 +618,8 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         ''' <summary>
-        ''' Column width in characters (8.43 by default) and row height in points (15).
+        ''' Column width in characters (8.43 by default) and row height in points (15). A character
+        ''' is 7 pixels, a column has 5 more, and a pixel is 0.75 points.
         ''' </summary>
         Friend Function ColWidth(ByVal pintCol As Integer) As Double
             Return If(mdicWidths.ContainsKey(pintCol), mdicWidths(pintCol), 8.43)
@@ -627,7 +628,7 @@ Namespace Microsoft.Office.Interop.Excel
             Return If(mdicHeights.ContainsKey(pintRow), mdicHeights(pintRow), 15.0)
         End Function
         Friend Shared Function WidthPoints(ByVal pdblChars As Double) As Double
-            Return (pdblChars * 7 + 5) * 0.75
+            Return Math.Round(pdblChars * 7 + 5) * 0.75
         End Function
 
         Friend Function ToXml() As XElement
@@ -655,6 +656,13 @@ Namespace Microsoft.Office.Interop.Excel
             For Each objTable As PivotTable In mlstPivots
                 objSheet.Add(objTable.ToXml)
             Next
+            Dim objPage As New XElement("pagesetup")
+            For Each objProperty In GetType(PageSetup).GetProperties
+                Dim objSetting As XElement = Encode("p", objProperty.GetValue(mobjPageSetup))
+                objSetting.SetAttributeValue("n", objProperty.Name)
+                objPage.Add(objSetting)
+            Next
+            objSheet.Add(objPage)
             Return objSheet
         End Function
 
@@ -677,6 +685,9 @@ Namespace Microsoft.Office.Interop.Excel
             mintShapesMade = mlstShapes.Count
             For Each objElement As XElement In pobjSheet.Elements("pivot")
                 mlstPivots.Add(PivotTable.FromXml(Me, objElement))
+            Next
+            For Each objSetting As XElement In pobjSheet.Element("pagesetup").Elements("p")
+                GetType(PageSetup).GetProperty(objSetting.Attribute("n").Value).SetValue(mobjPageSetup, Decode(objSetting))
             Next
         End Sub
     End Class
