@@ -14,5 +14,6 @@ trap 'kill $site 2>/dev/null || true' EXIT
 for i in $(seq 50); do curl -sf "http://127.0.0.1:$port/software/SLUpdate.ini" > /dev/null && break; sleep 0.2; done
 mkdir -p "$scratch/work" && cd "$scratch/work"
 export SL_DOWNLOAD_SITE="http://127.0.0.1:$port/software/"
-mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
   "$root/tests/SLUpdate.Tests/bin/Debug/net48/SLUpdate.Tests.dll" -noshadow "$@"
