@@ -25,6 +25,10 @@ Public Class ClientServerTests
             frm.btnUnzipSLC.PerformClick()
             Assert.Contains("...unzip complete.", frm.rtbLog.Text)
             Assert.True(File.Exists(Path.Combine(objSLRegistry.strSLInstallCDClientPath, "Setup.exe")))
+
+            ' Mono cannot start a program from a C:\ path, so the install ends in that message.
+            Assert.Equal("Install software?", Answer(Sub() frm.btnInstallSLC.PerformClick(), "Yes").Single.Text)
+            Assert.DoesNotContain("Can't find install folder", frm.rtbLog.Text)
         End Using
     End Sub
 
@@ -66,17 +70,20 @@ Public Class ClientServerTests
     End Sub
 
     <Theory>
-    <InlineData("BtnFolderSecurity", "*** Folder Security (MANUAL PROCESS)")>
-    <InlineData("BtnManualUpdate", "*** Update to Match Server (MANUAL)")>
-    <InlineData("btnFolders", "\Application\Download" & vbCrLf)>
-    <InlineData("BtnSLLogon", "*** Test Connection to SL")>
-    Public Sub ClientStepLogsItsInstructions(ByVal pstrButton As String, ByVal pstrExpected As String)
+    <InlineData(GetType(frmSLClient), "BtnFolderSecurity", "*** Folder Security (MANUAL PROCESS)")>
+    <InlineData(GetType(frmSLClient), "BtnManualUpdate", "*** Update to Match Server (MANUAL)")>
+    <InlineData(GetType(frmSLClient), "btnFolders", "\Application\Download" & vbCrLf)>
+    <InlineData(GetType(frmSLServer), "btnFolders", "\Application\Download" & vbCrLf)>
+    <InlineData(GetType(frmSLClient), "BtnSLLogon", "*** Test Connection to SL")>
+    Public Sub StepLogsItsInstructionsAndClearLogEmptiesThem(ByVal pobjForm As Type, ByVal pstrButton As String, ByVal pstrExpected As String)
         objSLRegistry.CheckFolderStructure()
-        Using frm = Shown(Of frmSLClient)()
+        Using frm As Form = CType(Activator.CreateInstance(pobjForm), Form)
+            frm.Show()
+            Dim rtbLog As RichTextBox = AllControls(frm).OfType(Of RichTextBox).Single
             Button(frm, pstrButton).PerformClick()
-            Assert.Contains(pstrExpected.Replace(vbCrLf, vbNewLine), frm.rtbLog.Text)
-            frm.btnClearLog.PerformClick()
-            Assert.Equal("", frm.rtbLog.Text)
+            Assert.Contains(pstrExpected.Replace(vbCrLf, vbNewLine), rtbLog.Text)
+            Button(frm, "btnClearLog").PerformClick()
+            Assert.Equal("", rtbLog.Text)
         End Using
     End Sub
 
