@@ -707,12 +707,29 @@ Namespace Microsoft.Office.Interop.Excel
 
     ''' <summary>
     ''' Settings kept by name: for a cell range they are laid on the cells, for a style they are
-    ''' the style's own.
+    ''' the style's own. Font and Interior both have a Color and a ColorIndex.
     ''' </summary>
     Public MustInherit Class FormatSettings
         Friend mobjRange As Range
         Friend mstrPrefix As String
         Private mdicValues As New Dictionary(Of String, Object)
+
+        Public Property Color As Object
+            Get
+                Return GetSetting("Color")
+            End Get
+            Set(ByVal value As Object)
+                SetSetting("Color", value)
+            End Set
+        End Property
+        Public Property ColorIndex As Object
+            Get
+                Return GetSetting("ColorIndex")
+            End Get
+            Set(ByVal value As Object)
+                SetSetting("ColorIndex", value)
+            End Set
+        End Property
 
         Protected Function GetSetting(ByVal pstrName As String) As Object
             If mobjRange IsNot Nothing Then Return mobjRange.GetFormat(mstrPrefix & pstrName)
@@ -760,22 +777,6 @@ Namespace Microsoft.Office.Interop.Excel
                 SetSetting("Size", value)
             End Set
         End Property
-        Public Property Color As Object
-            Get
-                Return GetSetting("Color")
-            End Get
-            Set(ByVal value As Object)
-                SetSetting("Color", value)
-            End Set
-        End Property
-        Public Property ColorIndex As Object
-            Get
-                Return GetSetting("ColorIndex")
-            End Get
-            Set(ByVal value As Object)
-                SetSetting("ColorIndex", value)
-            End Set
-        End Property
         Public Property Bold As Object
             Get
                 Return GetSetting("Bold")
@@ -796,22 +797,6 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Interior
         Inherits FormatSettings
-        Public Property Color As Object
-            Get
-                Return GetSetting("Color")
-            End Get
-            Set(ByVal value As Object)
-                SetSetting("Color", value)
-            End Set
-        End Property
-        Public Property ColorIndex As Object
-            Get
-                Return GetSetting("ColorIndex")
-            End Get
-            Set(ByVal value As Object)
-                SetSetting("ColorIndex", value)
-            End Set
-        End Property
         Public Property Pattern As Object
             Get
                 Return GetSetting("Pattern")
