@@ -63,9 +63,8 @@ Public Class frmSLUpdate
         For Each strLine As String In File.ReadAllLines(strIniFile)
             Dim intPos As Integer = strLine.IndexOf("=")
             If intPos > 0 AndAlso IsNumeric(strLine.Substring(0, intPos)) Then
-                If CInt(strLine.Substring(0, intPos)) > objSLRegistry.intLastUpdate Then
-                    lstUpdates(CInt(strLine.Substring(0, intPos))) = strLine.Substring(intPos + 1).Trim
-                End If
+                Dim intUpdate As Integer = CInt(strLine.Substring(0, intPos))
+                If intUpdate > objSLRegistry.intLastUpdate Then lstUpdates(intUpdate) = strLine.Substring(intPos + 1).Trim
             End If
         Next
         Return lstUpdates
