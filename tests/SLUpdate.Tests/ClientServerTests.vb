@@ -25,6 +25,8 @@ Public Class ClientServerTests
             frm.btnUnzipSLC.PerformClick()
             Assert.Contains("...unzip complete.", frm.rtbLog.Text)
             Assert.True(File.Exists(Path.Combine(objSLRegistry.strSLInstallCDClientPath, "Setup.exe")))
+            Answer(Sub() frm.btnDownloadSLC.PerformClick(), "OK")
+            Assert.Contains("...software downloaded: C:\SLInstallCD\SLC-Install-2020.zip", frm.rtbLog.Text)
 
             ' Mono cannot start a program from a C:\ path, so the install ends in that message.
             Assert.Equal("Install software?", Answer(Sub() frm.btnInstallSLC.PerformClick(), "Yes").Single.Text)
