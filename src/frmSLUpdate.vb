@@ -111,9 +111,7 @@ Public Class frmSLUpdate
             Dim lstUpdates As SortedList(Of Integer, String) = GetNewUpdates()
             If lstUpdates.Count = 0 Then
                 AddToLog("The software is up to date.")
-            End If
-
-            If Directory.Exists(objSLRegistry.strSLApplicationPath) = False Then
+            ElseIf Directory.Exists(objSLRegistry.strSLApplicationPath) = False Then
                 Directory.CreateDirectory(objSLRegistry.strSLApplicationPath)
             End If
 

@@ -243,19 +243,12 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbooks
-        Implements IEnumerable
         Private mobjApp As Application
         Friend mlstBooks As New List(Of Workbook)
 
         Friend Sub New(ByVal pobjApp As Application)
             mobjApp = pobjApp
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlstBooks.Count
-            End Get
-        End Property
 
         ''' <summary>
         ''' A new workbook with one sheet, "Sheet1", which becomes the active workbook.
@@ -282,10 +275,6 @@ Namespace Microsoft.Office.Interop.Excel
             mlstBooks.Add(pobjBook)
             mobjApp.mobjActiveWorkbook = pobjBook
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mlstBooks.GetEnumerator
-        End Function
     End Class
 
     Public Class Workbook
@@ -835,12 +824,6 @@ Namespace Microsoft.Office.Interop.Excel
             Return pstrName = "Normal" OrElse mlstStyles.Exists(Function(st) String.Equals(st.Name, pstrName, StringComparison.OrdinalIgnoreCase))
         End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlstStyles.Count
-            End Get
-        End Property
-
         Default Public ReadOnly Property Item(ByVal Index As Object) As Style
             Get
                 Dim objStyle = If(TypeOf Index Is String, mlstStyles.Find(Function(st) String.Equals(st.Name, CStr(Index), StringComparison.OrdinalIgnoreCase)), mlstStyles.ElementAtOrDefault(CInt(Index) - 1))
@@ -874,20 +857,6 @@ Namespace Microsoft.Office.Interop.Excel
             objName.RefersTo = CStr(RefersTo)
             Return objName
         End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlstNames.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Name
-            Get
-                Dim objName = mlstNames.Find(Function(nm) String.Equals(nm.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                If objName Is Nothing Then Throw Fail("Unable to get the Item property of the Names class")
-                Return objName
-            End Get
-        End Property
     End Class
 
     Public Class Range
@@ -901,21 +870,6 @@ Namespace Microsoft.Office.Interop.Excel
             mstrCount = pstrCount
         End Sub
 
-        Public ReadOnly Property Worksheet As Worksheet
-            Get
-                Return mobjSheet
-            End Get
-        End Property
-        Public ReadOnly Property Row As Integer
-            Get
-                Return mintArea(0)
-            End Get
-        End Property
-        Public ReadOnly Property Column As Integer
-            Get
-                Return mintArea(1)
-            End Get
-        End Property
         Public ReadOnly Property Address As String
             Get
                 Return modExcel.Address(mintArea)
@@ -1224,12 +1178,6 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
         Default Public ReadOnly Property Item(ByVal Index As Object) As Object
             Get
                 Dim objCondition = List.ElementAtOrDefault(CInt(Index) - 1)
@@ -1254,12 +1202,6 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Sub New(ByVal pobjSheet As Worksheet)
             mobjSheet = pobjSheet
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mobjSheet.mlstShapes.Count
-            End Get
-        End Property
 
         Default Public ReadOnly Property Item(ByVal Index As Object) As Shape
             Get
@@ -1389,21 +1331,12 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class SeriesCollection
-        Implements IEnumerable
         Friend mlstSeries As New List(Of Series)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlstSeries.Count
-            End Get
-        End Property
         Public Function NewSeries() As Series
             Dim objSeries As New Series With {.Name = "Series" & (mlstSeries.Count + 1)}
             mlstSeries.Add(objSeries)
             Return objSeries
-        End Function
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mlstSeries.GetEnumerator
         End Function
     End Class
 
@@ -1494,12 +1427,6 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class PivotCaches
         Friend mlstCaches As New List(Of PivotCache)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlstCaches.Count
-            End Get
-        End Property
-
         ''' <summary>
         ''' A cache of the source range; its first row holds the field names.
         ''' </summary>
@@ -1524,23 +1451,14 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class PivotTables
-        Implements IEnumerable
         Private mobjSheet As Worksheet
 
         Friend Sub New(ByVal pobjSheet As Worksheet)
             mobjSheet = pobjSheet
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mobjSheet.mlstPivots.Count
-            End Get
-        End Property
         Public Function Add(ByVal PivotCache As PivotCache, ByVal TableDestination As Object, Optional ByVal TableName As Object = Nothing) As PivotTable
             Return PivotCache.CreatePivotTable(TableDestination, TableName)
-        End Function
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mobjSheet.mlstPivots.GetEnumerator
         End Function
     End Class
 
