@@ -760,7 +760,7 @@ Public Class clsSLExcel
         'formats the cells as databar
         Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrCol)
         Try
-            xxx.FormatConditions(1).AddDatabar()
+            xxx.FormatConditions.AddDatabar()
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -1695,6 +1695,11 @@ Public Class clsSLExcel
         End Try
     End Sub
     Public Sub WSDelete(ByVal pstrname As String)
+        Try
+            mapp.ActiveWorkbook.Sheets(pstrname).Delete()
+        Catch ex As Exception
+            mstrError = ex.Message
+        End Try
     End Sub
 
     Private Function AddRange(ByVal pintWS As Integer) As Boolean

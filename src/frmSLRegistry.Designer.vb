@@ -267,9 +267,9 @@ Partial Class frmSLRegistry
         'lblError
         '
         Me.lblError.ForeColor = System.Drawing.Color.Red
-        Me.lblError.Location = New System.Drawing.Point(12, 495)
+        Me.lblError.Location = New System.Drawing.Point(12, 490)
         Me.lblError.Name = "lblError"
-        Me.lblError.Size = New System.Drawing.Size(298, 23)
+        Me.lblError.Size = New System.Drawing.Size(298, 45)
         Me.lblError.TabIndex = 21
         '
         'btnOK
@@ -296,7 +296,7 @@ Partial Class frmSLRegistry
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(484, 525)
+        Me.ClientSize = New System.Drawing.Size(484, 541)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.lblError)

@@ -540,6 +540,16 @@ Namespace Microsoft.Office.Interop.Excel
         Public Sub Activate()
             mobjBook.mobjActiveSheet = Me
         End Sub
+        ''' <summary>
+        ''' Takes the sheet out of its workbook; the sheet beside it becomes the active one. The last
+        ''' sheet can't go.
+        ''' </summary>
+        Public Sub Delete()
+            If mobjBook.mlstSheets.Count = 1 Then Throw Fail("A workbook must contain at least one visible worksheet.")
+            Dim intAt As Integer = mobjBook.mlstSheets.IndexOf(Me)
+            mobjBook.mlstSheets.RemoveAt(intAt)
+            If mobjBook.mobjActiveSheet Is Me Then mobjBook.mobjActiveSheet = mobjBook.mlstSheets(Math.Min(intAt, mobjBook.mlstSheets.Count - 1))
+        End Sub
 
         ''' <summary>
         ''' The sheet's pivot tables, or one of them by name or position.
@@ -1172,17 +1182,9 @@ Namespace Microsoft.Office.Interop.Excel
             mobjRange = pobjRange
         End Sub
 
-        Private ReadOnly Property List As List(Of FormatArea)
+        Public ReadOnly Property Count As Integer
             Get
-                Return mobjRange.mobjSheet.mlstFormats.Where(Function(fa) fa.strKey = "Databar" AndAlso fa.intArea.SequenceEqual(mobjRange.mintArea)).ToList
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Object
-            Get
-                Dim objCondition = List.ElementAtOrDefault(CInt(Index) - 1)
-                If objCondition Is Nothing Then Throw Fail("Unable to get the Item property of the FormatConditions class")
-                Return New Databar
+                Return mobjRange.mobjSheet.mlstFormats.Where(Function(fa) fa.strKey = "Databar" AndAlso fa.intArea.SequenceEqual(mobjRange.mintArea)).Count
             End Get
         End Property
 

@@ -223,4 +223,23 @@ Public Class ExcelTests
         Dim objBook = CloseAndReopen(objExcel)
         Assert.Equal({"Control", "Data", "Report", "Notes"}, objBook.Sheets.Cast(Of Excel.Worksheet).Select(Function(ws) ws.Name))
     End Sub
+
+    <Fact>
+    Public Sub WSCondFormatColLaysADataBarOnTheRange()
+        Dim objExcel = OpenWithData()
+        objExcel.WSCondFormatCol("B5:B10", "0", "100")
+        Assert.Equal("", objExcel.strError)
+        Assert.Equal(1, Sheet(CloseAndReopen(objExcel), "Data").Range("B5:B10").FormatConditions.Count)
+    End Sub
+
+    <Fact>
+    Public Sub WSDeleteRemovesTheNamedSheetAndKeepsTheErrorForAMissingOne()
+        Dim objExcel = OpenWithData()
+        objExcel.WSAdd("Extra")
+        objExcel.WSDelete("Extra")
+        Assert.Equal("", objExcel.strError)
+        objExcel.WSDelete("NoSuchSheet")
+        Assert.NotEqual("", objExcel.strError)
+        Assert.Equal({"Control", "Data", "Report"}, CloseAndReopen(objExcel).Sheets.Cast(Of Excel.Worksheet).Select(Function(ws) ws.Name))
+    End Sub
 End Class
