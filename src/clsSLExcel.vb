@@ -1003,7 +1003,7 @@ Public Class clsSLExcel
         ' Loading the image first makes a missing or unreadable file throw here, before anything
         ' is placed. The picture is embedded rather than linked, sized to the cell and psngSpace
         ' points shorter.
-        Image.FromFile(strFile)
+        Image.FromFile(strFile).Dispose()
         mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, xxx.Left, xxx.Top, xxx.Width, xxx.Height - psngSpace)
     End Sub
     Public Sub WSValueCRlogo(ByVal pstrFilename As String, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal psngYPos As Single, ByVal psngHeight As Single, ByVal psngSpace As Single)
@@ -1012,7 +1012,7 @@ Public Class clsSLExcel
         Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Dim strFile As String
         strFile = pstrFilename
-        Image.FromFile(strFile)
+        Image.FromFile(strFile).Dispose()
         mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, xxx.Left, xxx.Top + psngYPos, xxx.Width, psngHeight - psngSpace)
     End Sub
     Public Sub WSValueCRlogo(ByVal pstrFilename As String, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal psngXPos As Single, ByVal psngYPos As Single, ByVal psngHeight As Single, ByVal psngSpace As Single, ByVal psngWidth As Single)
@@ -1021,13 +1021,10 @@ Public Class clsSLExcel
         Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Dim strFile As String
         strFile = pstrFilename
-        Image.FromFile(strFile)
+        Image.FromFile(strFile).Dispose()
         ' A width of 0 means the cell's width.
         If psngWidth = 0 Then
             psngWidth = xxx.Width
-        End If
-        If psngXPos = 0 Then
-            psngXPos = xxx.Left
         End If
         mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, xxx.Left + psngXPos, xxx.Top + psngYPos, psngWidth, psngHeight - psngSpace)
     End Sub
@@ -1581,7 +1578,8 @@ Public Class clsSLExcel
         End Try
     End Function
     ''' <summary>
-    ''' Saves, closes and quits Excel. pstrPathFile is passed as the file name at close.
+    ''' Saves, closes and quits Excel, then drops the reference so that later calls create a new
+    ''' instance. pstrPathFile is passed as the file name at close.
     ''' </summary>
     Public Function WBClose(ByVal pstrPathFile As String) As Boolean
         Try
@@ -1590,6 +1588,7 @@ Public Class clsSLExcel
                 mwb.Close(True, pstrPathFile)
                 mapp.Visible = False
                 mapp.Quit()
+                mapp = Nothing
             End If
             Return True
         Catch ex As Exception
@@ -1663,7 +1662,7 @@ Public Class clsSLExcel
     Public Sub WSClear()
         Try
             CType(mapp.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Rows.Clear()
-            For xxx As Integer = 0 To mapp.Charts.Count
+            For xxx As Integer = mapp.ActiveWorkbook.ActiveSheet.ChartObjects.Count To 1 Step -1
                 Try
                     mapp.ActiveWorkbook.ActiveSheet.ChartObjects(xxx).Activate()
                     mapp.ActiveChart.Parent.Delete()

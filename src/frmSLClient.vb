@@ -176,6 +176,7 @@ Public Class frmSLClient
                 ' The exit code comes from Setup.exe itself. This form does not treat any value as
                 ' failure.
                 AddToLog("Install finished with exit code " & intStatus)
+                Proc.Dispose()
             End If
 
         Catch ex As Exception

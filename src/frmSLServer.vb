@@ -191,6 +191,7 @@ Public Class frmSLServer
 
                 'Alert user
                 AddToLog("Install finished with exit code " & intExitCode)
+                proInstall.Dispose()
 
             Else
                 'Canceled
@@ -333,6 +334,7 @@ Public Class frmSLServer
 
                 'Alert user
                 AddToLog("Install finished with exit code " & intExitCode)
+                proInstall.Dispose()
 
             Else
                 'Canceled

@@ -162,6 +162,7 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Application
         Friend mobjWorkbooks As Workbooks
         Friend mobjActiveWorkbook As Workbook
+        Friend mblnQuit As Boolean = False
 
         Public Sub New()
             mobjWorkbooks = New Workbooks(Me)
@@ -215,16 +216,6 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         ''' <summary>
-        ''' The chart sheets of the active workbook. This stand-in makes embedded charts only, so
-        ''' the list is empty.
-        ''' </summary>
-        Public ReadOnly Property Charts As Sheets
-            Get
-                Return New Sheets(Nothing)
-            End Get
-        End Property
-
-        ''' <summary>
         ''' Workspace files keep window positions; this stand-in has no windows, so there is
         ''' nothing to write.
         ''' </summary>
@@ -234,11 +225,12 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
 
         ''' <summary>
-        ''' Closes every workbook without saving.
+        ''' Closes every workbook without saving. The host ends, so this instance opens no more.
         ''' </summary>
         Public Sub Quit()
             mobjWorkbooks.mlstBooks.Clear()
             mobjActiveWorkbook = Nothing
+            mblnQuit = True
         End Sub
     End Class
 
@@ -272,6 +264,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         Private Sub Open(ByVal pobjBook As Workbook)
+            If mobjApp.mblnQuit Then Throw Fail("The RPC server is unavailable.")
             mlstBooks.Add(pobjBook)
             mobjApp.mobjActiveWorkbook = pobjBook
         End Sub
@@ -567,10 +560,11 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         ''' <summary>
-        ''' An embedded chart by name ("Chart 1") or position.
+        ''' An embedded chart by name ("Chart 1") or position; with no index, all of them.
         ''' </summary>
-        Public Function ChartObjects(ByVal Index As Object) As Object
+        Public Function ChartObjects(Optional ByVal Index As Object = Nothing) As Object
             Dim lstCharts = mlstShapes.Where(Function(sh) sh.mobjChart IsNot Nothing).ToList
+            If Index Is Nothing Then Return New ChartObjects With {.Count = lstCharts.Count}
             Dim objShape As Shape
             If TypeOf Index Is String Then
                 objShape = lstCharts.Find(Function(sh) String.Equals(sh.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
@@ -1290,6 +1284,13 @@ Namespace Microsoft.Office.Interop.Excel
             If pobjElement.Element("chart") IsNot Nothing Then objShape.mobjChart = Chart.FromXml(objShape, pobjElement.Element("chart"))
             Return objShape
         End Function
+    End Class
+
+    ''' <summary>
+    ''' A sheet's embedded charts, as many as there were when it was asked for.
+    ''' </summary>
+    Public Class ChartObjects
+        Public Property Count As Integer
     End Class
 
     ''' <summary>

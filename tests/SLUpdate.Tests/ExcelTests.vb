@@ -76,6 +76,11 @@ Public Class ExcelTests
         Assert.True(objAgain.OpenSpreadsheet())
         Assert.StartsWith("Excel Error:", objAgain.strError)
         Assert.Equal("Total", objAgain.getWSValue(2, "4", "E"))
+
+        ' Closed, the same object opens the workbook again in a new Excel.
+        Assert.True(objAgain.WBClose(objAgain.strPathFile))
+        Assert.True(objAgain.OpenSpreadsheet(), objAgain.strError)
+        Assert.Equal("Total", objAgain.getWSValue(2, "4", "E"))
     End Sub
 
     <Fact>
@@ -177,7 +182,7 @@ Public Class ExcelTests
         objExcel.WSClear()
         objData = Sheet(CloseAndReopen(objExcel), "Data")
         Assert.Null(objData.Range("A5").Value)
-        Assert.Equal({"Chart 2"}, objData.Shapes.Cast(Of Excel.Shape).Select(Function(sh) sh.Name))
+        Assert.Empty(objData.Shapes)
     End Sub
 
     <Fact>
@@ -209,8 +214,11 @@ Public Class ExcelTests
         objExcel.WSRowHeight("3:3", 30)
         objExcel.WSValueCRbarcode(strImage, 2, 3, 4)
         Assert.Throws(Of FileNotFoundException)(Sub() objExcel.WSValueCRbarcode(Path.Combine(mstrFolder, "None.png"), 2, 3, 4))
-        Dim objPicture As Excel.Shape = Sheet(CloseAndReopen(objExcel), "Data").Shapes(1)
-        Assert.Equal({48.0F, 30.0F, 48.0F, 26.0F}, {objPicture.Left, objPicture.Top, objPicture.Width, objPicture.Height})
+        ' An X position of 0 is the cell's left edge; a width of 0 is the cell's width.
+        objExcel.WSValueCRlogo(strImage, 2, 3, 0, 2, 20, 4, 0)
+        Dim objShapes = Sheet(CloseAndReopen(objExcel), "Data").Shapes
+        Assert.Equal({48.0F, 30.0F, 48.0F, 26.0F}, {objShapes(1).Left, objShapes(1).Top, objShapes(1).Width, objShapes(1).Height})
+        Assert.Equal({48.0F, 32.0F, 48.0F, 16.0F}, {objShapes(2).Left, objShapes(2).Top, objShapes(2).Width, objShapes(2).Height})
     End Sub
 
     <Fact>
