@@ -418,15 +418,15 @@ Public Class clsSLExcel
     End Function
     Public Sub WSOpen(ByVal pstrname As String)
         'opens an existing or an available worksheet
-        Dim xxx, xxxRow As Integer
+        Dim intSheet, intSheetCount As Integer
         Dim ok As Boolean = False
 
         'first look for the name given as an existing worksheet
         Try
-            xxxRow = mapp.Worksheets.Count
-            For xxx = 1 To xxxRow
-                If mapp.Worksheets(xxx).Name = pstrname Then
-                    mws(xxx) = mapp.Worksheets(xxx)
+            intSheetCount = mapp.Worksheets.Count
+            For intSheet = 1 To intSheetCount
+                If mapp.Worksheets(intSheet).Name = pstrname Then
+                    mws(intSheet) = mapp.Worksheets(intSheet)
                     ok = True
                     Exit For
                 End If
@@ -483,7 +483,7 @@ Public Class clsSLExcel
     Public Sub WSFormatColAlign(ByVal pintCol As Integer, ByVal pstrAlign As String)
         Try
             Dim strRC As String = striExcelCol(pintCol)
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC & ":" & strRC)
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC & ":" & strRC)
             Select Case pstrAlign
                 Case "NONE"
                 Case "CENTER"
@@ -501,7 +501,7 @@ Public Class clsSLExcel
         Try
             mapp.ActiveSheet.pageSetup.Orientation = Excel.XlPageOrientation.xlPortrait
             mapp.ActiveSheet.PageSetup.Zoom = 60
-            Dim xxx As Excel.Range = mapp.ActiveSheet.range("A:C")
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.range("A:C")
         Catch ex As Exception
         End Try
     End Sub
@@ -520,16 +520,16 @@ Public Class clsSLExcel
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub WSPageSetupZoom(ByVal pint As Integer)
+    Public Sub WSPageSetupZoom(ByVal pintZoom As Integer)
         'sets the Zoom level in percent IM28
         Try
-            mapp.ActiveSheet.PageSetup.Zoom = pint
+            mapp.ActiveSheet.PageSetup.Zoom = pintZoom
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub WSPageSetupTitleRows(ByVal pstr As String)
+    Public Sub WSPageSetupTitleRows(ByVal pstrTitleRows As String)
         Try
-            mapp.ActiveSheet.PageSetup.PrintTitleRows = pstr
+            mapp.ActiveSheet.PageSetup.PrintTitleRows = pstrTitleRows
         Catch ex As Exception
         End Try
     End Sub
@@ -567,55 +567,55 @@ Public Class clsSLExcel
     ''' Style errors are ignored, so the value is still written when the style name is unknown.
     ''' </summary>
     Public Sub WSValue(ByVal pstrRC As String, ByVal pstrValue As String, ByVal pstrStyle As String)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
-        xxx.Value2 = pstrValue
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
+        rngTarget.Value2 = pstrValue
         Try
-            xxx.Style = pstrStyle
+            rngTarget.Style = pstrStyle
         Catch ex As Exception
         End Try
     End Sub
 
     Public Sub WSValue(ByVal pstrRC As String, ByVal pstrValue As String, ByVal pstrStyle As String, ByVal pstrFormat As String)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
-        xxx.Value2 = pstrValue
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
+        rngTarget.Value2 = pstrValue
         Try
-            xxx.Style = pstrStyle
+            rngTarget.Style = pstrStyle
         Catch ex As Exception
         End Try
-        xxx.NumberFormat = pstrFormat
+        rngTarget.NumberFormat = pstrFormat
     End Sub
     ''' <summary>
     ''' An empty format leaves the number format alone. Bold and underline are only ever switched
     ''' on, never off.
     ''' </summary>
     Public Sub WSValue(ByVal pstrRC As String, ByVal pstrValue As String, ByVal pstrStyle As String, ByVal pstrFormat As String, ByVal pblnBold As Boolean, ByVal pblnUnderline As Boolean)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
-        xxx.Value2 = pstrValue
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
+        rngTarget.Value2 = pstrValue
         Try
-            xxx.Style = pstrStyle
+            rngTarget.Style = pstrStyle
         Catch ex As Exception
         End Try
 
-        If pstrFormat <> "" Then xxx.NumberFormat = pstrFormat
+        If pstrFormat <> "" Then rngTarget.NumberFormat = pstrFormat
         If pblnBold Then
-            xxx.Font.Bold = pblnBold
+            rngTarget.Font.Bold = pblnBold
         End If
         If pblnUnderline Then
-            xxx.Font.Underline = pblnUnderline
+            rngTarget.Font.Underline = pblnUnderline
         End If
     End Sub
     ''' <summary>
     ''' A size of 0 or less keeps the style's font size.
     ''' </summary>
     Public Sub WSValue(ByVal pstrRC As String, ByVal pstrValue As String, ByVal pstrStyle As String, ByVal pintSize As Integer)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
-        xxx.Value2 = pstrValue
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRC)
+        rngTarget.Value2 = pstrValue
         Try
-            xxx.Style = pstrStyle
+            rngTarget.Style = pstrStyle
         Catch ex As Exception
         End Try
         If pintSize > 0 Then
-            xxx.Font.Size = pintSize
+            rngTarget.Font.Size = pintSize
         End If
 
 
@@ -681,9 +681,9 @@ Public Class clsSLExcel
     ''' </summary>
     Public Sub WSColMerge(ByVal pstrRange As String)
         If pstrRange.Length > 0 Then
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
-            xxx.MergeCells = True
-            xxx.WrapText = True
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
+            rngTarget.MergeCells = True
+            rngTarget.WrapText = True
         End If
     End Sub
     ''' <summary>
@@ -691,9 +691,9 @@ Public Class clsSLExcel
     ''' capital letter. An empty cell gives Nothing; an error gives "" with the message in strError.
     ''' </summary>
     Public Function getWSValue(ByVal pintSheet As Integer, ByVal pstrRow As String, ByVal pstrCol As String) As String
-        Dim xxx0, xxx As String
-        xxx0 = ""
-        xxx = ""
+        Dim strValue, strRC As String
+        strValue = ""
+        strRC = ""
         Try
 
             If IsNumeric(pstrCol) = False Then
@@ -701,12 +701,12 @@ Public Class clsSLExcel
             End If
             Dim wsT As Excel.Worksheet = mapp.ActiveWorkbook.Sheets(pintSheet)
 
-            xxx = Me.strExcelColRow(pstrRow, pstrCol)
-            xxx0 = wsT.Range(xxx).Value
-            Return xxx0
+            strRC = Me.strExcelColRow(pstrRow, pstrCol)
+            strValue = wsT.Range(strRC).Value
+            Return strValue
         Catch ex As Exception
             mstrError = ex.Message
-            Return xxx0
+            Return strValue
         End Try
     End Function
     Public Function findWSValue(ByVal pstrFind As String, ByVal pintSheet As Integer, ByVal pstrCol As String, ByVal pintStartRow As Integer) As String
@@ -758,9 +758,9 @@ Public Class clsSLExcel
     End Function
     Public Sub WSCondFormatCol(ByVal pstrCol As String, ByVal pstrValue1 As String, ByVal pstrValue2 As String)
         'formats the cells as databar
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrCol)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrCol)
         Try
-            xxx.FormatConditions.AddDatabar()
+            rngTarget.FormatConditions.AddDatabar()
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -770,24 +770,24 @@ Public Class clsSLExcel
     ''' </summary>
     Public Sub WSSort(ByVal pstrDataRange As String, ByVal pstrSortRange As String)
         Try
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrDataRange)
-            xxx.Sort(Key1:=mapp.ActiveSheet.range(pstrSortRange), Order1:=Excel.XlSortOrder.xlAscending, Header:=Excel.XlYesNoGuess.xlYes, Orientation:=Excel.XlSortOrientation.xlSortColumns)
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrDataRange)
+            rngTarget.Sort(Key1:=mapp.ActiveSheet.range(pstrSortRange), Order1:=Excel.XlSortOrder.xlAscending, Header:=Excel.XlYesNoGuess.xlYes, Orientation:=Excel.XlSortOrientation.xlSortColumns)
         Catch ex As Exception
             mstrError = ex.Message
         End Try
     End Sub
     Public Sub WSSort(ByVal pstrDataRange As String, ByVal pstrSort1Range As String, ByVal pstrSort2Range As String, ByVal pstrSort3Range As String)
         Try
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrDataRange)
-            xxx.Sort(Key1:=mapp.ActiveSheet.range(pstrSort1Range), Order1:=Excel.XlSortOrder.xlAscending, Key2:=mapp.ActiveSheet.range(pstrSort2Range), Order2:=Excel.XlSortOrder.xlAscending, Key3:=mapp.ActiveSheet.range(pstrSort3Range), Order3:=Excel.XlSortOrder.xlAscending, Header:=Excel.XlYesNoGuess.xlYes, Orientation:=Excel.XlSortOrientation.xlSortColumns)
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrDataRange)
+            rngTarget.Sort(Key1:=mapp.ActiveSheet.range(pstrSort1Range), Order1:=Excel.XlSortOrder.xlAscending, Key2:=mapp.ActiveSheet.range(pstrSort2Range), Order2:=Excel.XlSortOrder.xlAscending, Key3:=mapp.ActiveSheet.range(pstrSort3Range), Order3:=Excel.XlSortOrder.xlAscending, Header:=Excel.XlYesNoGuess.xlYes, Orientation:=Excel.XlSortOrientation.xlSortColumns)
         Catch ex As Exception
             mstrError = ex.Message
         End Try
     End Sub
     Public Sub WSSortDesc(ByVal pstrDataRange As String, ByVal pstrSort1Range As String, ByVal pstrSort2Range As String, ByVal pstrSort3Range As String)
         Try
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrDataRange)
-            xxx.Sort(Key1:=mapp.ActiveSheet.range(pstrSort1Range), Order1:=Excel.XlSortOrder.xlDescending, Key2:=mapp.ActiveSheet.range(pstrSort2Range), Order2:=Excel.XlSortOrder.xlDescending, Key3:=mapp.ActiveSheet.range(pstrSort3Range), Order3:=Excel.XlSortOrder.xlDescending, Header:=Excel.XlYesNoGuess.xlYes, Orientation:=Excel.XlSortOrientation.xlSortColumns)
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrDataRange)
+            rngTarget.Sort(Key1:=mapp.ActiveSheet.range(pstrSort1Range), Order1:=Excel.XlSortOrder.xlDescending, Key2:=mapp.ActiveSheet.range(pstrSort2Range), Order2:=Excel.XlSortOrder.xlDescending, Key3:=mapp.ActiveSheet.range(pstrSort3Range), Order3:=Excel.XlSortOrder.xlDescending, Header:=Excel.XlYesNoGuess.xlYes, Orientation:=Excel.XlSortOrientation.xlSortColumns)
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -796,9 +796,9 @@ Public Class clsSLExcel
     ''' BorderAround draws only the outline of the range, not lines between its cells.
     ''' </summary>
     Public Sub WSBorder(ByVal pstrCR As String, Optional ByVal pintStyle As Excel.XlLineStyle = Excel.XlLineStyle.xlContinuous, Optional ByVal pintWeight As Excel.XlBorderWeight = Excel.XlBorderWeight.xlThin)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrCR)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrCR)
         Try
-            xxx.BorderAround(pintStyle, pintWeight, Excel.XlColorIndex.xlColorIndexAutomatic)
+            rngTarget.BorderAround(pintStyle, pintWeight, Excel.XlColorIndex.xlColorIndexAutomatic)
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -806,24 +806,24 @@ Public Class clsSLExcel
     Public Sub WSBorderCR(ByVal pintCol As Integer, ByVal pintRow As Integer, Optional ByVal pintStyle As Excel.XlLineStyle = Excel.XlLineStyle.xlContinuous, Optional ByVal pintWeight As Excel.XlBorderWeight = Excel.XlBorderWeight.xlThin)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Try
-            xxx.BorderAround(pintStyle, pintWeight, Excel.XlColorIndex.xlColorIndexAutomatic)
+            rngTarget.BorderAround(pintStyle, pintWeight, Excel.XlColorIndex.xlColorIndexAutomatic)
         Catch ex As Exception
             mstrError = ex.Message
         End Try
     End Sub
     Public Sub WSColor(ByVal pstrCR As String, Optional ByVal pintColor As Integer = 2, Optional ByVal pintFontColor As Integer = 1)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrCR)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrCR)
         Try
             ' Values 1 to 49 are taken as palette indexes. Anything else, including 0, is taken as
             ' an RGB colour value, so 255 is pure red. The font colour is always a palette index.
             If pintColor > 0 And pintColor < 50 Then
-                xxx.Interior.ColorIndex = pintColor
+                rngTarget.Interior.ColorIndex = pintColor
             Else
-                xxx.Interior.Color = pintColor
+                rngTarget.Interior.Color = pintColor
             End If
-            xxx.Font.ColorIndex = pintFontColor
+            rngTarget.Font.ColorIndex = pintFontColor
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -831,37 +831,37 @@ Public Class clsSLExcel
     Public Sub WSColorCR(ByVal pintCol As Integer, ByVal pintRow As Integer, Optional ByVal pdblColor As Double = 2, Optional ByVal pdblFontColor As Double = 1)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Try
             If pdblColor > 0 And pdblColor < 50 Then
-                xxx.Interior.ColorIndex = pdblColor
+                rngTarget.Interior.ColorIndex = pdblColor
             Else
-                xxx.Interior.Color = pdblColor
+                rngTarget.Interior.Color = pdblColor
             End If
-            xxx.Font.ColorIndex = pdblFontColor
+            rngTarget.Font.ColorIndex = pdblFontColor
         Catch ex As Exception
             mstrError = ex.Message
         End Try
     End Sub
     Public Sub WSRightAlign(ByVal pstrRange As String)
         If pstrRange.Length > 0 Then
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
-            xxx.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
-            xxx.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
+            rngTarget.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+            rngTarget.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
         End If
     End Sub
     Public Sub WSLeftAlign(ByVal pstrRange As String)
         If pstrRange.Length > 0 Then
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
-            xxx.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
-            xxx.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
+            rngTarget.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+            rngTarget.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
         End If
     End Sub
     Public Sub WSCenterAlign(ByVal pstrRange As String)
         If pstrRange.Length > 0 Then
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
-            xxx.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
-            xxx.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrRange)
+            rngTarget.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+            rngTarget.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
         End If
     End Sub
     ''' <summary>
@@ -871,9 +871,9 @@ Public Class clsSLExcel
     Public Sub WSFormulaCRa(ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal pstrValue As String, ByVal pintAlign As Integer, ByVal pblnBold As Boolean)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Try
-            xxx.Formula = pstrValue
+            rngTarget.Formula = pstrValue
             Select Case pintAlign
                 Case 1
                     WSRightAlign(strRC)
@@ -883,7 +883,7 @@ Public Class clsSLExcel
                     WSLeftAlign(strRC)
             End Select
             If pblnBold Then
-                xxx.Style = "StyleBold"
+                rngTarget.Style = "StyleBold"
             End If
         Catch ex As Exception
             mstrError = ex.Message
@@ -892,9 +892,9 @@ Public Class clsSLExcel
     Public Sub WSFormulaCR(ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal pstrValue As String)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Try
-            xxx.Formula = pstrValue
+            rngTarget.Formula = pstrValue
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -906,9 +906,9 @@ Public Class clsSLExcel
     Public Sub WSValueCRa(ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal pstrValue As String, ByVal pintAlign As Integer, ByVal pblnBold As Boolean)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Try
-            xxx.Value = pstrValue
+            rngTarget.Value = pstrValue
             Select Case pintAlign
                 Case 1
                     WSRightAlign(strRC)
@@ -918,7 +918,7 @@ Public Class clsSLExcel
                     WSLeftAlign(strRC)
             End Select
             If pblnBold Then
-                xxx.Style = "StyleBold"
+                rngTarget.Style = "StyleBold"
             End If
         Catch ex As Exception
             mstrError = ex.Message
@@ -927,9 +927,9 @@ Public Class clsSLExcel
     Public Sub WSValueCR(ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal pstrValue As String)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Try
-            xxx.Value = pstrValue
+            rngTarget.Value = pstrValue
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -938,9 +938,9 @@ Public Class clsSLExcel
         Dim wsT As Excel.Worksheet = mapp.ActiveWorkbook.Sheets(pintTab)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = wsT.Range(strRC)
+        Dim rngTarget As Excel.Range = wsT.Range(strRC)
         Try
-            xxx.Value = pstrValue
+            rngTarget.Value = pstrValue
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -948,23 +948,23 @@ Public Class clsSLExcel
     Public Sub WSValueCR(ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal pstrValue As String, ByVal pstrStyle As String)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
-        xxx.Value2 = pstrValue
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        rngTarget.Value2 = pstrValue
         Try
-            xxx.Style = pstrStyle
+            rngTarget.Style = pstrStyle
         Catch ex As Exception
         End Try
     End Sub
     Public Sub WSValueCR(ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal pstrValue As String, ByVal pstrStyle As String, ByVal pstrFormat As String)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
-        xxx.Value2 = pstrValue
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        rngTarget.Value2 = pstrValue
         Try
-            xxx.Style = pstrStyle
+            rngTarget.Style = pstrStyle
         Catch ex As Exception
         End Try
-        xxx.NumberFormat = pstrFormat
+        rngTarget.NumberFormat = pstrFormat
     End Sub
     Public Sub WSChangeColor(ByVal pintPage As Integer, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal pintCol2 As Integer, ByVal pintRow2 As Integer)
         Dim strRC As String = ""
@@ -997,46 +997,46 @@ Public Class clsSLExcel
     Public Sub WSValueCRbarcode(ByVal pstrFilename As String, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal psngSpace As Single)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Dim strFile As String
         strFile = pstrFilename
         ' Loading the image first makes a missing or unreadable file throw here, before anything
         ' is placed. The picture is embedded rather than linked, sized to the cell and psngSpace
         ' points shorter.
         Image.FromFile(strFile).Dispose()
-        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, xxx.Left, xxx.Top, xxx.Width, xxx.Height - psngSpace)
+        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, rngTarget.Left, rngTarget.Top, rngTarget.Width, rngTarget.Height - psngSpace)
     End Sub
     Public Sub WSValueCRlogo(ByVal pstrFilename As String, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal psngYPos As Single, ByVal psngHeight As Single, ByVal psngSpace As Single)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Dim strFile As String
         strFile = pstrFilename
         Image.FromFile(strFile).Dispose()
-        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, xxx.Left, xxx.Top + psngYPos, xxx.Width, psngHeight - psngSpace)
+        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, rngTarget.Left, rngTarget.Top + psngYPos, rngTarget.Width, psngHeight - psngSpace)
     End Sub
     Public Sub WSValueCRlogo(ByVal pstrFilename As String, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal psngXPos As Single, ByVal psngYPos As Single, ByVal psngHeight As Single, ByVal psngSpace As Single, ByVal psngWidth As Single)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
-        Dim xxx As Excel.Range = mapp.ActiveSheet.Range(strRC)
+        Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
         Dim strFile As String
         strFile = pstrFilename
         Image.FromFile(strFile).Dispose()
         ' A width of 0 means the cell's width.
         If psngWidth = 0 Then
-            psngWidth = xxx.Width
+            psngWidth = rngTarget.Width
         End If
-        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, xxx.Left + psngXPos, xxx.Top + psngYPos, psngWidth, psngHeight - psngSpace)
+        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, rngTarget.Left + psngXPos, rngTarget.Top + psngYPos, psngWidth, psngHeight - psngSpace)
     End Sub
     ''' <summary>
     ''' "PIE" gives a 3D pie; any other type gives a line chart.
     ''' </summary>
     Public Sub WSChart(ByVal pstrSource As String, ByVal pstrType As String)
         Try
-            Dim xxx As Excel.Range = mapp.ActiveSheet.Range(pstrSource)
+            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(pstrSource)
             Dim xlChart As Excel.Chart
             xlChart = CType(mapp.ActiveSheet, Excel.Worksheet).Shapes.AddChart().Chart
-            xlChart.SetSourceData(xxx)
+            xlChart.SetSourceData(rngTarget)
             Select Case pstrType
                 Case "PIE"
                     xlChart.ChartType = Excel.XlChartType.xl3DPie
@@ -1194,19 +1194,19 @@ Public Class clsSLExcel
             mstrError = ex.Message
         End Try
     End Sub
-    Public Sub PTUpdate(ByVal pint As Integer)
+    Public Sub PTUpdate(ByVal pintLastDataField As Integer)
         Try
             If IsNothing(mPT) Then Exit Sub
             With mPT
                 ' ManualUpdate holds off recalculation until all fields are placed. It is switched
                 ' back off at the end and in the handler, so the table is not left frozen.
                 .ManualUpdate = True
-                For xxx As Integer = 0 To 5
+                For intSlot As Integer = 0 To 5
                     Try
                         ' Empty slots are skipped. An unset slot throws on Length, and the inner
                         ' handler absorbs it; fields the source lacks are skipped the same way.
-                        If strPageField(xxx).Length > 0 Then
-                            .PivotFields(strPageField(xxx)).Orientation = Excel.XlPivotFieldOrientation.xlPageField
+                        If strPageField(intSlot).Length > 0 Then
+                            .PivotFields(strPageField(intSlot)).Orientation = Excel.XlPivotFieldOrientation.xlPageField
                         End If
                     Catch ex As Exception
                     End Try
@@ -1218,57 +1218,57 @@ Public Class clsSLExcel
                     .PivotFields(strPageField(0)).CurrentPage = getWSValue(2, "4", "2")
                 Catch ex As Exception
                 End Try
-                For xxx As Integer = 0 To 5
+                For intSlot As Integer = 0 To 5
                     Try
-                        If strRowField(xxx).Length > 0 Then
-                            .PivotFields(strRowField(xxx)).Orientation = Excel.XlPivotFieldOrientation.xlRowField
+                        If strRowField(intSlot).Length > 0 Then
+                            .PivotFields(strRowField(intSlot)).Orientation = Excel.XlPivotFieldOrientation.xlRowField
                         End If
                     Catch ex As Exception
                     End Try
                 Next
-                For xxx As Integer = 0 To 5
+                For intSlot As Integer = 0 To 5
                     Try
-                        If strColField(xxx).Length > 0 Then
-                            .PivotFields(strColField(xxx)).Orientation = Excel.XlPivotFieldOrientation.xlColumnField
+                        If strColField(intSlot).Length > 0 Then
+                            .PivotFields(strColField(intSlot)).Orientation = Excel.XlPivotFieldOrientation.xlColumnField
                         End If
                     Catch ex As Exception
                     End Try
                 Next
-                ' pint is the last data slot used, at most 15. Every slot up to it must hold a
+                ' pintLastDataField is the last data slot used, at most 15. Every slot up to it must hold a
                 ' string, even an empty one. Here the Length test sits outside the inner handler,
                 ' so an unset slot ends the whole update through the outer handler.
-                For xxx As Integer = 0 To pint
-                    If strDataField(xxx).Length > 0 Then
+                For intSlot As Integer = 0 To pintLastDataField
+                    If strDataField(intSlot).Length > 0 Then
                         Try
-                            .PivotFields(strDataField(xxx)).Orientation = Excel.XlPivotFieldOrientation.xlDataField
+                            .PivotFields(strDataField(intSlot)).Orientation = Excel.XlPivotFieldOrientation.xlDataField
                             ' Excel names a newly added data field "Sum of " plus the source name
                             ' only when it defaults to summing, as it does for numeric columns.
                             ' For other columns this lookup fails, and the field keeps its default
                             ' caption, function and format.
-                            With .PivotFields("Sum of " & strDataField(xxx))
+                            With .PivotFields("Sum of " & strDataField(intSlot))
                                 ' The codes "Avg", "Cnt", "Min" and "Max" set the function and add
                                 ' the code to the caption, e.g. "Amount (Avg)". Any other code
                                 ' keeps Sum and the "Sum of" caption.
-                                Select Case strDataFieldCalc(xxx)
+                                Select Case strDataFieldCalc(intSlot)
                                     Case "Avg"
-                                        .Caption = strDataField(xxx) & " (" & strDataFieldCalc(xxx) & ")"
+                                        .Caption = strDataField(intSlot) & " (" & strDataFieldCalc(intSlot) & ")"
                                         .Function = Excel.XlConsolidationFunction.xlAverage
-                                        .NumberFormat = strDataFieldFormat(xxx)
+                                        .NumberFormat = strDataFieldFormat(intSlot)
                                     Case "Cnt"
-                                        .Caption = strDataField(xxx) & " (" & strDataFieldCalc(xxx) & ")"
+                                        .Caption = strDataField(intSlot) & " (" & strDataFieldCalc(intSlot) & ")"
                                         .Function = Excel.XlConsolidationFunction.xlCount
-                                        .NumberFormat = strDataFieldFormat(xxx)
+                                        .NumberFormat = strDataFieldFormat(intSlot)
                                     Case "Min"
-                                        .Caption = strDataField(xxx) & " (" & strDataFieldCalc(xxx) & ")"
+                                        .Caption = strDataField(intSlot) & " (" & strDataFieldCalc(intSlot) & ")"
                                         .Function = Excel.XlConsolidationFunction.xlMin
-                                        .NumberFormat = strDataFieldFormat(xxx)
+                                        .NumberFormat = strDataFieldFormat(intSlot)
                                     Case "Max"
-                                        .Caption = strDataField(xxx) & " (" & strDataFieldCalc(xxx) & ")"
+                                        .Caption = strDataField(intSlot) & " (" & strDataFieldCalc(intSlot) & ")"
                                         .Function = Excel.XlConsolidationFunction.xlMax
-                                        .NumberFormat = strDataFieldFormat(xxx)
+                                        .NumberFormat = strDataFieldFormat(intSlot)
                                     Case Else
                                         .Function = Excel.XlConsolidationFunction.xlSum
-                                        .NumberFormat = strDataFieldFormat(xxx)
+                                        .NumberFormat = strDataFieldFormat(intSlot)
                                 End Select
                             End With
                         Catch ex As Exception
@@ -1279,10 +1279,10 @@ Public Class clsSLExcel
                 ' Row fields are collapsed from the innermost slot (5) out to the outermost (0).
                 ' Then the first item of the outer field is opened again, so only that group shows
                 ' its detail.
-                For xxx As Integer = 5 To 0 Step -1
+                For intSlot As Integer = 5 To 0 Step -1
                     Try
-                        If strRowField(xxx).Length > 0 Then
-                            .PivotFields(strRowField(xxx)).ShowDetail = False
+                        If strRowField(intSlot).Length > 0 Then
+                            .PivotFields(strRowField(intSlot)).ShowDetail = False
                         End If
                     Catch ex As Exception
                     End Try
@@ -1463,15 +1463,15 @@ Public Class clsSLExcel
             ' Only slots 1 to 5 are used here. Slots before pstrGroup become page fields, filtered
             ' to the cell their Sheet, Row and Col slots name. Reaching pstrGroup stops the loop
             ' so that field can become the row field. Empty or bad slots are skipped.
-            For xxx As Integer = 1 To 5
+            For intSlot As Integer = 1 To 5
                 Try
-                    If strPageField(xxx).Length > 0 Then
-                        If strPageField(xxx) = pstrGroup Then
+                    If strPageField(intSlot).Length > 0 Then
+                        If strPageField(intSlot) = pstrGroup Then
                             Exit For
                         End If
-                        mapp.ActiveSheet.PivotTables(strPTName).PivotFields(strPageField(xxx)).Orientation = Excel.XlPivotFieldOrientation.xlPageField
+                        mapp.ActiveSheet.PivotTables(strPTName).PivotFields(strPageField(intSlot)).Orientation = Excel.XlPivotFieldOrientation.xlPageField
                     End If
-                    mapp.ActiveSheet.PivotTables(strPTName).PivotFields(strPageField(xxx)).CurrentPage = getWSValue(strPageFieldSheet(xxx), strPageFieldRow(xxx), strPageFieldCol(xxx))
+                    mapp.ActiveSheet.PivotTables(strPTName).PivotFields(strPageField(intSlot)).CurrentPage = getWSValue(strPageFieldSheet(intSlot), strPageFieldRow(intSlot), strPageFieldCol(intSlot))
                 Catch ex As Exception
                 End Try
             Next
@@ -1662,9 +1662,9 @@ Public Class clsSLExcel
     Public Sub WSClear()
         Try
             CType(mapp.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Rows.Clear()
-            For xxx As Integer = mapp.ActiveWorkbook.ActiveSheet.ChartObjects.Count To 1 Step -1
+            For intChart As Integer = mapp.ActiveWorkbook.ActiveSheet.ChartObjects.Count To 1 Step -1
                 Try
-                    mapp.ActiveWorkbook.ActiveSheet.ChartObjects(xxx).Activate()
+                    mapp.ActiveWorkbook.ActiveSheet.ChartObjects(intChart).Activate()
                     mapp.ActiveChart.Parent.Delete()
                 Catch ex As Exception
                     mstrError = ex.Message
@@ -1708,12 +1708,12 @@ Public Class clsSLExcel
             ws = mapp.Worksheets(pintWS)
             ws.activate()
 
-            Dim xxx As Integer = 1
+            Dim intCol As Integer = 1
             Do
                 ' Writes 2, 4, 8 ... 1024 across row 1, columns A to J.
-                mwb.Worksheets(pintWS).cells(1, xxx).value = 2 ^ xxx
-                xxx = xxx + 1
-            Loop While (xxx <= 10)
+                mwb.Worksheets(pintWS).cells(1, intCol).value = 2 ^ intCol
+                intCol = intCol + 1
+            Loop While (intCol <= 10)
 
         Catch ex1 As Runtime.InteropServices.COMException
             Me.strError = "Excel Error: " & ex1.Source & "  " & Hex(ex1.ErrorCode) & " " & ex1.Message
@@ -1735,40 +1735,40 @@ Public Class clsSLExcel
         'this gets the range that is the ranging of the display
         'it starts at pRange and goes down until it finds a
         'row marked Grand Total.
-        Dim strColBeg As Integer = Me.intExcelCol(pstrSrcCR.Substring(0, 1))
-        Dim strRowBeg As Integer = Val(pstrSrcCR.Substring(1, 1))
-        Dim strColEnd As Integer = strColBeg
-        Dim strRowEnd As Integer = strRowBeg
+        Dim intColBeg As Integer = Me.intExcelCol(pstrSrcCR.Substring(0, 1))
+        Dim intRowBeg As Integer = Val(pstrSrcCR.Substring(1, 1))
+        Dim intColEnd As Integer = intColBeg
+        Dim intRowEnd As Integer = intRowBeg
 
         Try
             'loops looking for the end of the data
             'goes down until it finds a row marked Grand Total, which is the last of the list
-            For introws As Integer = strRowBeg To 99999
+            For introws As Integer = intRowBeg To 99999
                 ' The "Grand Total" row itself is left out of the range. A blank cell only ends
                 ' the scan after row 50, so gaps in the first 50 rows stay inside the range. And
                 ' binds tighter than OrElse here.
-                If getWSValue(pintSrcTab, introws, strColBeg) = "Grand Total" OrElse
-                   introws > 50 And getWSValue(pintSrcTab, introws, strColBeg) = "" Then
+                If getWSValue(pintSrcTab, introws, intColBeg) = "Grand Total" OrElse
+                   introws > 50 And getWSValue(pintSrcTab, introws, intColBeg) = "" Then
                     Exit For
                 Else
-                    strRowEnd = introws
+                    intRowEnd = introws
                 End If
             Next
 
             'loops looking for the end of the data
             'moves right until it a blank space
-            For intcols As Integer = strColBeg To 100
+            For intcols As Integer = intColBeg To 100
                 ' The width comes from the first row only. The first blank heading, or column 100,
                 ' ends it.
-                If getWSValue(pintSrcTab, strRowBeg, intcols) = "" Then
+                If getWSValue(pintSrcTab, intRowBeg, intcols) = "" Then
                     Exit For
                 Else
-                    strColEnd = intcols
+                    intColEnd = intcols
                 End If
             Next
             ' Example: data headed in A4, four filled heading cells and "Grand Total" in row 21
             ' give "$A$4:$D$20".
-            Return Me.strExcelColRow(strRowBeg.ToString, strColBeg.ToString) & ":" & Me.strExcelColRow(strRowEnd.ToString, strColEnd.ToString)
+            Return Me.strExcelColRow(intRowBeg.ToString, intColBeg.ToString) & ":" & Me.strExcelColRow(intRowEnd.ToString, intColEnd.ToString)
 
         Catch ex As Exception
             mstrError = ex.Message

@@ -315,7 +315,7 @@ Public Class clsSLRegistry
     Private mstrRegularLastUpdateKey As String = "Software\VB and VBA Program Settings\SELTAVO\SLUpdate"
 
     Private mstrDot As String = "."
-    Private mstrAss As String = "*"
+    Private mstrAsterisk As String = "*"
 
     Public Sub New()
         Try

@@ -376,10 +376,10 @@ Public Class frmSLServer
             ' Declining only logs a message. No registry values are touched.
             If MsgBox("Do you want to change these settings now?", MsgBoxStyle.YesNo, "Change Registry Settings?") = MsgBoxResult.Yes Then
                 'Repair registry keys
-                Dim objfrmHWSettings As New frmSLRegistry
+                Dim objfrmRegistry As New frmSLRegistry
                 ' ShowDialog blocks until the settings form is closed by the user.
-                objfrmHWSettings.ShowDialog()
-                objfrmHWSettings.Close()
+                objfrmRegistry.ShowDialog()
+                objfrmRegistry.Close()
 
             Else
                 AddToLog("Settings not changed.")
