@@ -232,7 +232,7 @@ Public Class clsSLExcel
             Return "A"
         End Try
     End Function
-    Private Function intiExcelCol(ByVal pstrcol As String) As String
+    Private Function intiExcelCol(ByVal pstrcol As String) As Integer
         Dim strvalues As String = "AABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim intval As Integer = 0
         Try
@@ -483,7 +483,6 @@ Public Class clsSLExcel
     Public Sub WSFormatColAlign(ByVal pintCol As Integer, ByVal pstrAlign As String)
         Try
             Dim strRC As String = striExcelCol(pintCol)
-            Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC & ":" & strRC)
             Select Case pstrAlign
                 Case "NONE"
                 Case "CENTER"
@@ -501,7 +500,6 @@ Public Class clsSLExcel
         Try
             mapp.ActiveSheet.pageSetup.Orientation = Excel.XlPageOrientation.xlPortrait
             mapp.ActiveSheet.PageSetup.Zoom = 60
-            Dim rngTarget As Excel.Range = mapp.ActiveSheet.range("A:C")
         Catch ex As Exception
         End Try
     End Sub
@@ -998,35 +996,29 @@ Public Class clsSLExcel
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
         Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
-        Dim strFile As String
-        strFile = pstrFilename
         ' Loading the image first makes a missing or unreadable file throw here, before anything
         ' is placed. The picture is embedded rather than linked, sized to the cell and psngSpace
         ' points shorter.
-        Image.FromFile(strFile).Dispose()
-        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, rngTarget.Left, rngTarget.Top, rngTarget.Width, rngTarget.Height - psngSpace)
+        Image.FromFile(pstrFilename).Dispose()
+        mapp.ActiveSheet.Shapes.AddPicture(pstrFilename, False, True, rngTarget.Left, rngTarget.Top, rngTarget.Width, rngTarget.Height - psngSpace)
     End Sub
     Public Sub WSValueCRlogo(ByVal pstrFilename As String, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal psngYPos As Single, ByVal psngHeight As Single, ByVal psngSpace As Single)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
         Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
-        Dim strFile As String
-        strFile = pstrFilename
-        Image.FromFile(strFile).Dispose()
-        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, rngTarget.Left, rngTarget.Top + psngYPos, rngTarget.Width, psngHeight - psngSpace)
+        Image.FromFile(pstrFilename).Dispose()
+        mapp.ActiveSheet.Shapes.AddPicture(pstrFilename, False, True, rngTarget.Left, rngTarget.Top + psngYPos, rngTarget.Width, psngHeight - psngSpace)
     End Sub
     Public Sub WSValueCRlogo(ByVal pstrFilename As String, ByVal pintCol As Integer, ByVal pintRow As Integer, ByVal psngXPos As Single, ByVal psngYPos As Single, ByVal psngHeight As Single, ByVal psngSpace As Single, ByVal psngWidth As Single)
         Dim strRC As String = ""
         strRC = Me.strExcelColRow(pintRow.ToString, pintCol.ToString)
         Dim rngTarget As Excel.Range = mapp.ActiveSheet.Range(strRC)
-        Dim strFile As String
-        strFile = pstrFilename
-        Image.FromFile(strFile).Dispose()
+        Image.FromFile(pstrFilename).Dispose()
         ' A width of 0 means the cell's width.
         If psngWidth = 0 Then
             psngWidth = rngTarget.Width
         End If
-        mapp.ActiveSheet.Shapes.AddPicture(strFile, False, True, rngTarget.Left + psngXPos, rngTarget.Top + psngYPos, psngWidth, psngHeight - psngSpace)
+        mapp.ActiveSheet.Shapes.AddPicture(pstrFilename, False, True, rngTarget.Left + psngXPos, rngTarget.Top + psngYPos, psngWidth, psngHeight - psngSpace)
     End Sub
     ''' <summary>
     ''' "PIE" gives a 3D pie; any other type gives a line chart.
@@ -1160,10 +1152,8 @@ Public Class clsSLExcel
     Public Sub PTCreate(ByVal pintDestTab As Integer, ByVal pstrDestCR As String, ByVal pintSrcTab As Integer)
         Try
             Dim rngDest As Excel.Range = mws(pintDestTab).Range(pstrDestCR)
-            Dim ptCache As Excel.PivotCache = mapp.ActiveWorkbook.PivotCaches.Add(Excel.XlPivotTableSourceType.xlDatabase, mws(pintSrcTab).UsedRange)
-            mPTCache = ptCache
-            Dim pt As Excel.PivotTable = mws(pintDestTab).PivotTables.Add(PivotCache:=mPTCache, TableDestination:=rngDest, TableName:="PT_Report")
-            mPT = pt
+            mPTCache = mapp.ActiveWorkbook.PivotCaches.Add(Excel.XlPivotTableSourceType.xlDatabase, mws(pintSrcTab).UsedRange)
+            mPT = mws(pintDestTab).PivotTables.Add(PivotCache:=mPTCache, TableDestination:=rngDest, TableName:="PT_Report")
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -1175,10 +1165,8 @@ Public Class clsSLExcel
         Dim strRange As String = strBeg & ":" & strEnd
         Try
             Dim rngDest As Excel.Range = mws(pintDestTab).Range(pstrDestCR)
-            Dim ptCache As Excel.PivotCache = mapp.ActiveWorkbook.PivotCaches.Add(Excel.XlPivotTableSourceType.xlDatabase, mws(pintSrcTab).Range(strRange))
-            mPTCache = ptCache
-            Dim pt As Excel.PivotTable = mws(pintDestTab).PivotTables.Add(PivotCache:=mPTCache, TableDestination:=rngDest, TableName:="PT_Report")
-            mPT = pt
+            mPTCache = mapp.ActiveWorkbook.PivotCaches.Add(Excel.XlPivotTableSourceType.xlDatabase, mws(pintSrcTab).Range(strRange))
+            mPT = mws(pintDestTab).PivotTables.Add(PivotCache:=mPTCache, TableDestination:=rngDest, TableName:="PT_Report")
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -1186,10 +1174,8 @@ Public Class clsSLExcel
     Public Sub PTCreate(ByVal pintDestTab As Integer, ByVal pstrDestCR As String, ByVal pintSrcTab As Integer, ByVal pstrSrcRng As String)
         Try
             Dim rngDest As Excel.Range = mws(pintDestTab).Range(pstrDestCR)
-            Dim ptCache As Excel.PivotCache = mapp.ActiveWorkbook.PivotCaches.Add(Excel.XlPivotTableSourceType.xlDatabase, mws(pintSrcTab).Range(pstrSrcRng))
-            mPTCache = ptCache
-            Dim pt As Excel.PivotTable = mws(pintDestTab).PivotTables.Add(PivotCache:=ptCache, TableDestination:=rngDest, TableName:="PT_Report")
-            mPT = pt
+            mPTCache = mapp.ActiveWorkbook.PivotCaches.Add(Excel.XlPivotTableSourceType.xlDatabase, mws(pintSrcTab).Range(pstrSrcRng))
+            mPT = mws(pintDestTab).PivotTables.Add(PivotCache:=mPTCache, TableDestination:=rngDest, TableName:="PT_Report")
         Catch ex As Exception
             mstrError = ex.Message
         End Try

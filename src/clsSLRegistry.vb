@@ -533,7 +533,6 @@ Public Class clsSLRegistry
         Try
             Dim oWS = CreateObject("WScript.Shell")
             Dim oLink
-            oWS = CreateObject("WScript.Shell")
             Dim sLinkFile As String = oWS.SpecialFolders("Desktop") & "\" & pstrAppName & ".lnk"
             oLink = oWS.CreateShortcut(sLinkFile)
             ' Environment variables in pstrAppPath are expanded for the target and working folder,

@@ -363,7 +363,7 @@ Public Class frmSLServer
             AddToLog("***")
 
             AddToLog(" ")
-            AddToLog("64-Bit OS:      " & vbTab & CStr(objSLRegistry.bln64bitOS))
+            AddToLog("64-Bit OS:      " & vbTab & objSLRegistry.bln64bitOS)
             AddToLog("Computer Name:  " & vbTab & objSLRegistry.strDeviceName)
             AddToLog(" ")
             AddToLog("*** Server Information")
