@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' Software update dialog. SLUpdate.ini on the download site lists the updates, one
 ''' "number=zip file" line each under "[Updates]"; those newer than the last update installed are

@@ -1,5 +1,3 @@
-Imports SLUpdate
-
 Public Class ClientServerTests
     Private Shared Function SiteBytes(ByVal pstrFile As String) As Byte()
         Using objClient As New System.Net.WebClient

@@ -1,6 +1,3 @@
-Imports Microsoft.Office.Interop
-Imports SLUpdate
-
 Public Class ExcelTests
     Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath, Path.GetRandomFileName)
 

@@ -1,5 +1,3 @@
-Imports SLUpdate
-
 Public Class MainWindowTests
     <Fact>
     Public Sub StartShowsVersionTitleAndOverview()

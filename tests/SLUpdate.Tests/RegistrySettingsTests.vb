@@ -1,6 +1,3 @@
-Imports Microsoft.Win32
-Imports SLUpdate
-
 Public Class RegistrySettingsTests
     Private Shared ReadOnly mstrAdminSubKey As String = "SOFTWARE\Wow6432Node\SELTAVO"
 

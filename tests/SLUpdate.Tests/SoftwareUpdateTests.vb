@@ -1,6 +1,3 @@
-Imports System.IO.Compression
-Imports SLUpdate
-
 Public Class SoftwareUpdateTests
     <Fact>
     Public Sub CheckListsOnlyTheUpdatesNewerThanTheLastInstalled()
